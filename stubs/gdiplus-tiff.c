@@ -68,8 +68,8 @@ static int compression(const EncoderParameters *params)
 {
     switch (parameter(params, &CompressionParameter, 0)) {
     case 2: return COMPRESSION_LZW;
-    case 3: return COMPRESSION_CCITTFAX4;
-    case 4: return COMPRESSION_CCITTFAX3;
+    case 3: return COMPRESSION_CCITTFAX3;
+    case 4: return COMPRESSION_CCITTFAX4;
     case 5: return COMPRESSION_CCITTRLE;
     default: return COMPRESSION_NONE;
     }
@@ -80,7 +80,7 @@ static Status write_page(TIFF *tiff, void *image, const EncoderParameters *param
 {
     unsigned width, height;
     float x_dpi, y_dpi;
-    ColorPalette palette;
+    ColorPalette palette = { 0, 0 };
     BitmapData data;
     GdipGetImageWidth(image, &width);
     GdipGetImageHeight(image, &height);
@@ -91,16 +91,17 @@ static Status write_page(TIFF *tiff, void *image, const EncoderParameters *param
     Status status = GdipBitmapLockBits(image, &rect, ImageLockModeRead, PixelFormat1bppIndexed, &data);
     if (status != Ok)
         return status;
-    /* A set bit selects palette entry 1: black on white paper when entry 0 is the darker one. */
-    unsigned dark0 = (palette.Entries[0] & 0xff) + (palette.Entries[0] >> 8 & 0xff) + (palette.Entries[0] >> 16 & 0xff);
-    unsigned dark1 = (palette.Entries[1] & 0xff) + (palette.Entries[1] >> 8 & 0xff) + (palette.Entries[1] >> 16 & 0xff);
+    /* A set bit selects palette entry 1, white in the default palette (libgdiplus gives none for
+     * a new 1bpp bitmap); min-is-white only when the palette makes entry 0 the brighter one. */
+    int white0 = palette.Count >= 2 && (palette.Entries[0] & 0xff) + (palette.Entries[0] >> 8 & 0xff) + (palette.Entries[0] >> 16 & 0xff)
+        > (palette.Entries[1] & 0xff) + (palette.Entries[1] >> 8 & 0xff) + (palette.Entries[1] >> 16 & 0xff);
     TIFFSetField(tiff, TIFFTAG_SUBFILETYPE, FILETYPE_PAGE);
     TIFFSetField(tiff, TIFFTAG_IMAGEWIDTH, width);
     TIFFSetField(tiff, TIFFTAG_IMAGELENGTH, height);
     TIFFSetField(tiff, TIFFTAG_BITSPERSAMPLE, 1);
     TIFFSetField(tiff, TIFFTAG_SAMPLESPERPIXEL, 1);
     TIFFSetField(tiff, TIFFTAG_COMPRESSION, compression(params));
-    TIFFSetField(tiff, TIFFTAG_PHOTOMETRIC, dark0 <= dark1 ? PHOTOMETRIC_MINISBLACK : PHOTOMETRIC_MINISWHITE);
+    TIFFSetField(tiff, TIFFTAG_PHOTOMETRIC, white0 ? PHOTOMETRIC_MINISWHITE : PHOTOMETRIC_MINISBLACK);
     TIFFSetField(tiff, TIFFTAG_ROWSPERSTRIP, height);
     TIFFSetField(tiff, TIFFTAG_RESOLUTIONUNIT, RESUNIT_INCH);
     TIFFSetField(tiff, TIFFTAG_XRESOLUTION, x_dpi);
