@@ -308,10 +308,10 @@ Public Class frmTIFFDPIConvertor
             intI = 0
             byteMask = 128
             For intXX As Integer = 0 To intWidth - 1
-                ' Each pixel is four bytes. The bytes at offsets 1 to 3 are added, giving 0 to
-                ' 765, and a sum above 500 sets the bit. For example, 200 + 200 + 120 = 520 sets
-                ' it, and 180 + 160 + 150 = 490 leaves it clear.
-                sum = Convert.ToInt32(aryImage(intIndexOriginal + 1)) + Convert.ToInt32(aryImage(intIndexOriginal + 2)) + Convert.ToInt32(aryImage(intIndexOriginal + 3))
+                ' Each pixel is four bytes: blue, green, red, alpha. The bytes at offsets 0 to 2
+                ' are added, giving 0 to 765, and a sum above 500 sets the bit. For example,
+                ' 200 + 200 + 120 = 520 sets it, and 180 + 160 + 150 = 490 leaves it clear.
+                sum = Convert.ToInt32(aryImage(intIndexOriginal)) + Convert.ToInt32(aryImage(intIndexOriginal + 1)) + Convert.ToInt32(aryImage(intIndexOriginal + 2))
                 If sum > bwThreshold Then
                     ' A set bit selects palette entry 1, which is white in the default palette of
                     ' a new 1bpp indexed bitmap. Bright pixels therefore become white and the rest
@@ -471,7 +471,7 @@ Public Class frmTIFFDPIConvertor
             encoderParams.Param(0) = encoderPrmCompression
             encoderParams.Param(1) = encoderPrmPageSelection
             newphoto.Save(location, encoderInfo, encoderParams)
-            For j As Integer = 0 To PageNumber - 1
+            For j As Integer = 1 To PageNumber - 1
 
                 encoderPrmPageSelection = New EncoderParameter(encoderSave, EncoderValue.FrameDimensionPage)
                 encoderPrmCompression = New EncoderParameter(encoderCompression, EncoderValue.CompressionCCITT4)

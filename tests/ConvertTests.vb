@@ -92,4 +92,41 @@ Public Class ConvertTests
         IO.File.Delete(file)
     End Sub
 
+    <Fact>
+    Public Sub RedInkBecomesBlackAndPaperWhite()
+        Dim bmp As New Bitmap(16, 8, PixelFormat.Format32bppArgb)
+        Using g As Graphics = Graphics.FromImage(bmp)
+            g.Clear(Color.White)
+            g.FillRectangle(Brushes.Red, 0, 0, 8, 8)
+        End Using
+        Dim form As New frmTIFFDPIConvertor()
+        form.chkResize.Checked = False
+        Dim result As Bitmap = form.ConvertToBitonal(bmp)
+        Assert.Equal(PixelFormat.Format1bppIndexed, result.PixelFormat)
+        Assert.Equal(Color.Black.ToArgb(), result.GetPixel(3, 3).ToArgb())
+        Assert.Equal(Color.White.ToArgb(), result.GetPixel(12, 3).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub NewPagesFollowTheExistingOnesAndSetResolutionGives600Square()
+        Dim file As String = WriteGreyTiff(100, Page(40, 30), Page(40, 30))
+        Dim folder As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Path.GetDirectoryName(file)
+        Dim form As New frmTIFFDPIConvertor()
+        form.chkResize.Checked = False
+        Assert.True(form.saveToExistingFile(file, {Page(20, 16)}, "TIFF"))
+        Environment.CurrentDirectory = folder
+        Using result As Image = Image.FromFile(file)
+            Assert.Equal(3, result.GetFrameCount(FrameDimension.Page))
+            result.SelectActiveFrame(FrameDimension.Page, 2)
+            Assert.Equal({20, 16}, {result.Width, result.Height})
+        End Using
+        Using backup As Image = Image.FromFile(Path.Combine(Path.GetDirectoryName(file), "Backup.tif"))
+            Assert.Equal(2, backup.GetFrameCount(FrameDimension.Page))
+        End Using
+        IO.File.Delete(file)
+        IO.File.Delete(Path.Combine(Path.GetDirectoryName(file), "Backup.tif"))
+        Assert.Equal(New Size(600, 600), form.setResolution(New Bitmap(40, 30, PixelFormat.Format24bppRgb)).Size)
+    End Sub
+
 End Class
