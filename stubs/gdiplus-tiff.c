@@ -28,6 +28,7 @@ Status GdipGetImageVerticalResolution(void *image, float *resolution);
 Status GdipGetImageWidth(void *image, unsigned *width);
 Status GdipGetImageHeight(void *image, unsigned *height);
 Status GdipGetImagePixelFormat(void *image, int *format);
+Status GdipGetImagePaletteSize(void *image, int *size);
 Status GdipGetImagePalette(void *image, ColorPalette *palette, int size);
 Status GdipBitmapLockBits(void *bitmap, const Rect *rect, unsigned flags, int format, BitmapData *data);
 Status GdipBitmapUnlockBits(void *bitmap, BitmapData *data);
@@ -75,10 +76,16 @@ static int compression(const EncoderParameters *params)
     }
 }
 
+static unsigned brightness(unsigned argb)
+{
+    return (argb & 0xff) + (argb >> 8 & 0xff) + (argb >> 16 & 0xff);
+}
+
 /* Writes a 1bpp image as the next page (directory) of tiff. */
 static Status write_page(TIFF *tiff, void *image, const EncoderParameters *params)
 {
     unsigned width, height;
+    int palette_size;
     float x_dpi, y_dpi;
     ColorPalette palette = { 0, 0 };
     BitmapData data;
@@ -86,15 +93,15 @@ static Status write_page(TIFF *tiff, void *image, const EncoderParameters *param
     GdipGetImageHeight(image, &height);
     StubGetImageHorizontalResolution(image, &x_dpi);
     StubGetImageVerticalResolution(image, &y_dpi);
-    GdipGetImagePalette(image, &palette, sizeof palette);
+    /* libgdiplus takes only the exact size. */
+    if (GdipGetImagePaletteSize(image, &palette_size) == Ok && palette_size <= (int)sizeof palette)
+        GdipGetImagePalette(image, &palette, palette_size);
     Rect rect = { 0, 0, width, height };
     Status status = GdipBitmapLockBits(image, &rect, ImageLockModeRead, PixelFormat1bppIndexed, &data);
     if (status != Ok)
         return status;
-    /* A set bit selects palette entry 1, white in the default palette (libgdiplus gives none for
-     * a new 1bpp bitmap); min-is-white only when the palette makes entry 0 the brighter one. */
-    int white0 = palette.Count >= 2 && (palette.Entries[0] & 0xff) + (palette.Entries[0] >> 8 & 0xff) + (palette.Entries[0] >> 16 & 0xff)
-        > (palette.Entries[1] & 0xff) + (palette.Entries[1] >> 8 & 0xff) + (palette.Entries[1] >> 16 & 0xff);
+    /* A set bit selects palette entry 1: min-is-white when entry 0 is the brighter one. */
+    int white0 = palette.Count >= 2 && brightness(palette.Entries[0]) > brightness(palette.Entries[1]);
     TIFFSetField(tiff, TIFFTAG_SUBFILETYPE, FILETYPE_PAGE);
     TIFFSetField(tiff, TIFFTAG_IMAGEWIDTH, width);
     TIFFSetField(tiff, TIFFTAG_IMAGELENGTH, height);
