@@ -139,6 +139,11 @@ Public Class frmTIFFDPIConvertor
             Dim msg As String = lbl_NoOfFiles.Text & " Image(s) convert succesfully"
             MsgBox(msg, MsgBoxStyle.Information, "Convert")
         Catch ex As Exception
+            ' A loadImage that fails part way leaves objImage holding the file.
+            While objImage IsNot Nothing
+                objImage.Dispose()
+                objImage = Nothing
+            End While
             MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Error")
             BtnRemove.Enabled = True
             btnRemoveAll.Enabled = True
@@ -241,7 +246,7 @@ Public Class frmTIFFDPIConvertor
             End Using
         Else
             ' This aliases the caller's bitmap, so the Dispose calls below then dispose the input
-            ' too. When a converted copy is made instead, the input is left undisposed.
+            ' too. When a converted copy is made instead, the input is disposed at the end.
             rImageOriginal = original
         End If
 
@@ -347,6 +352,7 @@ Public Class frmTIFFDPIConvertor
             rImageOriginal.Dispose()
             rImageOriginal = Nothing
         End While
+        original.Dispose()
         Return rImageResult
     End Function
     Public Function setResolution(ByVal original As Bitmap) As Bitmap
@@ -381,9 +387,10 @@ Public Class frmTIFFDPIConvertor
     ''' it in for fileName. Throws when bmp is Nothing.
     ''' </summary>
     Function saveToExistingFile(ByVal fileName As String, ByVal bmp() As Image, ByVal type As String) As Boolean
+        Dim Result As System.IO.FileStream = Nothing
         Try
             Dim originalFile As Image = Nothing
-            Dim Result As System.IO.FileStream = System.IO.File.Open(fileName, System.IO.FileMode.Open, System.IO.FileAccess.ReadWrite)
+            Result = System.IO.File.Open(fileName, System.IO.FileMode.Open, System.IO.FileAccess.ReadWrite)
             originalFile = Image.FromStream(Result)
             Dim pageNumber As Integer = getPageNumber(originalFile)
             If Not bmp Is Nothing Then
@@ -413,6 +420,7 @@ Public Class frmTIFFDPIConvertor
             File.Replace("ixretoTemp.tif", fileName, "Backup.tif", True)
             Return True
         Catch ex As Exception
+            If Result IsNot Nothing Then Result.Close()
             Throw New Exception(ex.Message + "  Error in saving as multipage ")
         End Try
     End Function
@@ -488,7 +496,6 @@ Public Class frmTIFFDPIConvertor
                 encoderPrmCompression = New EncoderParameter(encoderCompression, EncoderValue.CompressionCCITT4)
                 encoderParams.Param(0) = encoderPrmCompression
                 encoderParams.Param(1) = encoderPrmPageSelection
-                bmp(i) = ConvertToBitonal(DirectCast(bmp(i), Bitmap))
                 newphoto.SaveAdd(bmp(i), encoderParams)
             Next
             encoderPrmPageSelection = New EncoderParameter(encoderSave, EncoderValue.Flush)
@@ -571,6 +578,7 @@ Public Class frmTIFFDPIConvertor
             lbl_NoOfFiles.Text = LstFiles.Items.Count
             lbl_NoOfFiles.Visible = True
         Catch ex As Exception
+            MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Error")
             lblMessage.Text = ""
             Application.DoEvents()
             BtnRemove.Enabled = True

@@ -107,19 +107,24 @@ Public Class ConvertTests
         Assert.Equal(Color.White.ToArgb(), result.GetPixel(12, 3).ToArgb())
     End Sub
 
-    <Fact>
-    Public Sub NewPagesFollowTheExistingOnesAndSetResolutionGives600Square()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub NewPagesFollowTheExistingOnesAndSetResolutionGives600Square(ByVal resize As Boolean)
         Dim file As String = WriteGreyTiff(100, Page(40, 30), Page(40, 30))
         Dim folder As String = Environment.CurrentDirectory
         Environment.CurrentDirectory = Path.GetDirectoryName(file)
         Dim form As New frmTIFFDPIConvertor()
-        form.chkResize.Checked = False
+        form.chkResize.Checked = resize
+        form.GetType().GetField("ResizeScheme", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, 2.0)
         Assert.True(form.saveToExistingFile(file, {Page(20, 16)}, "TIFF"))
         Environment.CurrentDirectory = folder
+        Dim scale As Integer = If(resize, 2, 1)
         Using result As Image = Image.FromFile(file)
             Assert.Equal(3, result.GetFrameCount(FrameDimension.Page))
             result.SelectActiveFrame(FrameDimension.Page, 2)
-            Assert.Equal({20, 16}, {result.Width, result.Height})
+            ' Each new page is resized once.
+            Assert.Equal({20 * scale, 16 * scale}, {result.Width, result.Height})
         End Using
         Using backup As Image = Image.FromFile(Path.Combine(Path.GetDirectoryName(file), "Backup.tif"))
             Assert.Equal(2, backup.GetFrameCount(FrameDimension.Page))
