@@ -74,7 +74,7 @@ Public Class frmTIFFDPIConvertor
     ''' skipped and the controls are enabled again.
     ''' </summary>
     Private Sub fnConvert()
-        ' StopTime marks the start of the batch and StartTime the end of each file, so the elapsed
+        ' StartTime marks the start of the batch and StopTime the end of each file, so the elapsed
         ' text is cumulative seconds.
         Static StartTime, StopTime As DateTime
         Dim i As Integer = 0
@@ -87,7 +87,7 @@ Public Class frmTIFFDPIConvertor
                 .Minimum = 0
                 .Value = 0
             End With
-            StopTime = Now
+            StartTime = Now
             lblElapsed.Text = ""
             lblMessage.Text = "In progress of converting files, Please wait..."
             BtnRemove.Enabled = False
@@ -112,8 +112,8 @@ Public Class frmTIFFDPIConvertor
                 inImage1.Dispose()
                 loadImage(multipageExportPath)
                 saveMultipage(scannedImages, multipageExportPath, "TIFF")
-                StartTime = Now
-                Dim span As TimeSpan = StartTime.Subtract(StopTime)
+                StopTime = Now
+                Dim span As TimeSpan = StopTime.Subtract(StartTime)
                 lblElapsed.Text = span.TotalSeconds.ToString("0")
                 ProgressBar1.Value = ProgressBar1.Value + 1
                 ' Whole percent, truncated: 3 of 8 files gives Int(37.5) = 37.
