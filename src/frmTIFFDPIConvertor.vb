@@ -653,7 +653,7 @@ Public Class frmTIFFDPIConvertor
         SaveFileDialog1.ShowDialog()
     End Sub
 
-    Private Sub frmTIFFDPIConvertor_Closed(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub frmTIFFDPIConvertor_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' After Yes, End stops the process immediately, without further closing events.
         If MsgBox("Are you sure to exit?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + vbDefaultButton2, Me.Text) = MsgBoxResult.No Then
             e.Cancel = True
