@@ -368,13 +368,11 @@ Public Class frmTIFFDPIConvertor
             rImageOriginal = original
         End If
         ' The output is always 600 x 600 pixels, whatever the input proportions.
-        Dim width As Integer = 600
-        Dim height As Integer = 600
-        Dim finalWidth = CInt(Val(width))
-        Dim finalHeight = CInt(Val(height))
+        Dim finalWidth As Integer = 600
+        Dim finalHeight As Integer = 600
         Dim bmp As New Bitmap(finalWidth, finalHeight)
         Dim g As Graphics
-        g = Graphics.FromImage(DirectCast(bmp, System.Drawing.Image))
+        g = Graphics.FromImage(bmp)
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         g.DrawImage(rImageOriginal, New Rectangle(0, 0, finalWidth, _
          finalHeight), New Rectangle(0, 0, rImageOriginal.Width, _
