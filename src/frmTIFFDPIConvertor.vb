@@ -624,9 +624,7 @@ Public Class frmTIFFDPIConvertor
                 Application.DoEvents()
             End If
             For Each foundFolder As String In Directory.GetDirectories(iStrMyFolder)
-                Dim i As String
-                i = foundFolder
-                ListFolder(i)
+                ListFolder(foundFolder)
             Next
 
         End If
