@@ -103,7 +103,6 @@ Public Class frmTIFFDPIConvertor
             Application.DoEvents()
             For i = 0 To LstFiles.Items.Count - 1
                 Dim multipageExportPath As String = ""
-                Dim fileName As String = Path.GetFileNameWithoutExtension(LstFiles.Items.Item(i))
                 multipageExportPath = Path.GetFullPath(LstFiles.Items.Item(i))
                 ' The resolution is read through a handle that is disposed at once. Image.FromFile
                 ' keeps the file locked until disposal, and the file is overwritten below.
@@ -393,8 +392,6 @@ Public Class frmTIFFDPIConvertor
             Dim pageNumber As Integer = getPageNumber(originalFile)
             If Not bmp Is Nothing Then
 
-                Dim encoderInfo As ImageCodecInfo = getCodecForstring(type)
-
                 For i As Integer = 0 To bmp.Length - 1
                     If bmp(i) Is Nothing Then
                         Continue For
@@ -462,8 +459,6 @@ Public Class frmTIFFDPIConvertor
             Dim encoderCompression As Encoder
 
             'if multipage
-            encoderSave = Encoder.SaveFlag
-            encoderCompression = Encoder.Compression
             'get associated encoder parameter for pagination
             'set up encoder parameter and add to encoder paramaters object
             encoderSave = Encoder.SaveFlag
