@@ -311,7 +311,7 @@ Public Class frmTIFFDPIConvertor
             intIndexResult = intY * rResultBounds.Stride
             intI = 0
             byteMask = 128
-            For intXX As Integer = 0 To intWidth - 1
+            For intX As Integer = 0 To intWidth - 1
                 ' Each pixel is four bytes: blue, green, red, alpha. The bytes at offsets 0 to 2
                 ' are added, giving 0 to 765, and a sum above 500 sets the bit. For example,
                 ' 200 + 200 + 120 = 520 sets it, and 180 + 160 + 150 = 490 leaves it clear.
