@@ -5,8 +5,9 @@ Imports System.Reflection
 Imports Xunit
 
 ''' <summary>
-''' Jobs 6 and 8: pages made bitonal at a new DPI and written as CCITT4 TIFFs, through the steps
-''' that fnConvert joins (its closing message box is left out).
+''' Pages made bitonal at a new DPI and written as CCITT4 TIFFs, through the steps that fnConvert
+''' joins (its closing message box is left out), and the form's public saveToExistingFile and
+''' setResolution.
 ''' </summary>
 Public Class ConvertTests
 

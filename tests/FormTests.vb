@@ -7,8 +7,8 @@ Imports Xunit
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Jobs 1 to 5: the start and the list, count and DPI box, through the form's own handlers. The
-''' dialogs are modal, so the handlers that follow them are called directly.
+''' The start and the list, count and DPI box, through the form's own handlers. The dialogs are
+''' modal, so the handlers that follow them are called directly.
 ''' </summary>
 Public Class FormTests
 
